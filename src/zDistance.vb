@@ -1,0 +1,51 @@
+Public Class zDistance
+
+	Private Const pi As Double = 3.14159265358979
+
+	Public Function distance(ByRef lat1, ByRef lon1, ByRef lat2, ByRef lon2, ByRef unit)
+		Dim theta = lon1 - lon2
+		Dim dist
+
+		dist = Math.Sin(deg2rad(lat1)) * Math.Sin(deg2rad(lat2)) + Math.Cos(deg2rad(lat1)) * Math.Cos(deg2rad(lat2)) * Math.Cos(deg2rad(theta))
+
+		dist = acos(dist)
+		dist = rad2deg(dist)
+		' Degrees times 60 gives arc minutes; one degree comes to 69.09 miles.
+		Dim miles = dist * 60 * 1.1515
+
+		Select Case UCase(unit)
+			Case "K"
+				miles = miles * 1.609344
+			Case "N"
+				miles = miles * 0.8684
+		End Select
+
+		Return miles
+	End Function
+
+	Public Function acos(ByRef Rad)
+		Dim returnVar As Object = 0
+
+		' Exactly 1 keeps the default 0 and exactly -1 returns pi, because Sqrt(1 - Rad*Rad) is
+		' zero there.
+		If Math.Abs(Rad) <> 1 Then
+			returnVar = pi / 2 - Math.Atan(Rad / Math.Sqrt(1 - Rad * Rad))
+		ElseIf Rad = -1 Then
+			returnVar = pi
+		End If
+
+		Return returnVar
+	End Function
+
+	Public Function deg2rad(ByRef Deg)
+		Dim returnVar As Double = (Deg * pi) / 180
+
+		Return returnVar
+	End Function
+	Public Function rad2deg(ByRef Rad)
+		Dim returnVar As Double = (Rad * 180) / pi
+
+		Return returnVar
+	End Function
+
+End Class
