@@ -5,6 +5,66 @@ Imports System.Xml.Serialization
 
 Namespace NearestWebService
     
+    ''' <summary>
+    ''' Handlers take the sender and an AddOrUpdateEntryCompletedEventArgs; any method with this
+    ''' shape can be attached.
+    ''' </summary>
+    <System.CodeDom.Compiler.GeneratedCodeAttribute("System.Web.Services", "2.0.50727.1433")>  _
+    Public Delegate Sub AddOrUpdateEntryCompletedEventHandler(ByVal sender As Object, ByVal e As AddOrUpdateEntryCompletedEventArgs)
+    
+    '''<remarks/>
+    <System.CodeDom.Compiler.GeneratedCodeAttribute("System.Web.Services", "2.0.50727.1433")>  _
+    Public Delegate Sub RemoveAllFromListCompletedEventHandler(ByVal sender As Object, ByVal e As RemoveAllFromListCompletedEventArgs)
+    
+    '''<remarks/>
+    <System.CodeDom.Compiler.GeneratedCodeAttribute("System.Web.Services", "2.0.50727.1433")>  _
+    Public Delegate Sub UpdateCustomerTotalsCompletedEventHandler(ByVal sender As Object, ByVal e As System.ComponentModel.AsyncCompletedEventArgs)
+    
+    '''<remarks/>
+    <System.CodeDom.Compiler.GeneratedCodeAttribute("System.Web.Services", "2.0.50727.1433")>  _
+    Public Delegate Sub RemoveEntryFromListCompletedEventHandler(ByVal sender As Object, ByVal e As RemoveEntryFromListCompletedEventArgs)
+    
+    '''<remarks/>
+    <System.CodeDom.Compiler.GeneratedCodeAttribute("System.Web.Services", "2.0.50727.1433")>  _
+    Public Delegate Sub GetListCountCompletedEventHandler(ByVal sender As Object, ByVal e As GetListCountCompletedEventArgs)
+    
+    '''<remarks/>
+    <System.CodeDom.Compiler.GeneratedCodeAttribute("System.Web.Services", "2.0.50727.1433")>  _
+    Public Delegate Sub GetAllInListCompletedEventHandler(ByVal sender As Object, ByVal e As GetAllInListCompletedEventArgs)
+    
+    '''<remarks/>
+    <System.CodeDom.Compiler.GeneratedCodeAttribute("System.Web.Services", "2.0.50727.1433")>  _
+    Public Delegate Sub GetListRecordWithTemplateCompletedEventHandler(ByVal sender As Object, ByVal e As GetListRecordWithTemplateCompletedEventArgs)
+    
+    '''<remarks/>
+    <System.CodeDom.Compiler.GeneratedCodeAttribute("System.Web.Services", "2.0.50727.1433")>  _
+    Public Delegate Sub GetTemplateCompletedEventHandler(ByVal sender As Object, ByVal e As GetTemplateCompletedEventArgs)
+    
+    '''<remarks/>
+    <System.CodeDom.Compiler.GeneratedCodeAttribute("System.Web.Services", "2.0.50727.1433")>  _
+    Public Delegate Sub SetTempateCompletedEventHandler(ByVal sender As Object, ByVal e As SetTempateCompletedEventArgs)
+    
+    '''<remarks/>
+    <System.CodeDom.Compiler.GeneratedCodeAttribute("System.Web.Services", "2.0.50727.1433")>  _
+    Public Delegate Sub GetEntryFromListCompletedEventHandler(ByVal sender As Object, ByVal e As GetEntryFromListCompletedEventArgs)
+    
+    '''<remarks/>
+    <System.CodeDom.Compiler.GeneratedCodeAttribute("System.Web.Services", "2.0.50727.1433")>  _
+    Public Delegate Sub SetTempateWithGoogleDetailsCompletedEventHandler(ByVal sender As Object, ByVal e As SetTempateWithGoogleDetailsCompletedEventArgs)
+    
+    '''<remarks/>
+    <System.CodeDom.Compiler.GeneratedCodeAttribute("System.Web.Services", "2.0.50727.1433")>  _
+    Public Delegate Sub GetNearestToPostCodeTemplateCompletedEventHandler(ByVal sender As Object, ByVal e As GetNearestToPostCodeTemplateCompletedEventArgs)
+    
+    '''<remarks/>
+    <System.CodeDom.Compiler.GeneratedCodeAttribute("System.Web.Services", "2.0.50727.1433")>  _
+    Public Delegate Sub GetNearestToPostCodeTemplateAndMapCompletedEventHandler(ByVal sender As Object, ByVal e As GetNearestToPostCodeTemplateAndMapCompletedEventArgs)
+    
+    '''<remarks/>
+    <System.CodeDom.Compiler.GeneratedCodeAttribute("System.Web.Services", "2.0.50727.1433")>  _
+    Public Delegate Sub GetNearestToPostCodeXMLCompletedEventHandler(ByVal sender As Object, ByVal e As GetNearestToPostCodeXMLCompletedEventArgs)
+    
+    
     '''<remarks/>
     <System.CodeDom.Compiler.GeneratedCodeAttribute("System.Web.Services", "2.0.50727.1433"),  _
      System.Diagnostics.DebuggerStepThroughAttribute(),  _
