@@ -68,7 +68,7 @@ Friend Class Jobs
     Public Shared Function Run(ByVal Job As Action, Optional ByVal DuringJob As Action = Nothing) As List(Of String)
         Dim Boxes As New List(Of String)
         Global.NearestImporter.My.MyProject.Forms.Form1.Timer1.Enabled = False
-        Dim Closer As New Timer With {.Interval = 20}
+        Dim Closer As New Timer With {.Interval = 5}
         AddHandler Closer.Tick, Sub()
                                     If DuringJob IsNot Nothing Then
                                         Dim Once As Action = DuringJob
