@@ -1,6 +1,6 @@
 Module Globals
 
-    Public MS_DBConnectionString_POSTMANAGER = "Data Source=203.0.113.10,1433;Initial Catalog=POSTMANAGER;uid=sa;pwd=<password>"
+    Public MS_DBConnectionString_POSTMANAGER = My.Settings.MS_DBConnectionString_POSTMANAGER
 
     Public StopFlg As Integer
 

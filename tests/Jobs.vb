@@ -6,13 +6,15 @@ Friend Class Jobs
 
     ''' <summary>
     ''' Mono's settings provider reads no config file where there is no entry assembly, as under the
-    ''' test runner, so the values of src/app.config (the test assembly's config) are handed on.
+    ''' test runner, so the values of src/app.config (the test assembly's config) are handed on,
+    ''' and to Globals' connection string, which may have been read before.
     ''' </summary>
     Shared Sub New()
         Dim Section As System.Configuration.ClientSettingsSection = CType(System.Configuration.ConfigurationManager.GetSection("applicationSettings/NearestImporter.My.MySettings"), System.Configuration.ClientSettingsSection)
         For Each Setting As System.Configuration.SettingElement In Section.Settings
             Global.NearestImporter.My.MySettings.Default(Setting.Name) = Setting.Value.ValueXml.InnerText
         Next
+        MS_DBConnectionString_POSTMANAGER = Global.NearestImporter.My.MySettings.Default.MS_DBConnectionString_POSTMANAGER
     End Sub
 
     Public Shared ReadOnly Workbook As String = IO.Path.Combine(IO.Path.GetTempPath(), "nearestimporter-tests-" & Process.GetCurrentProcess().Id & ".txt")

@@ -63,6 +63,15 @@ Namespace My
                 Return CType(Me("NearestImporter_NearestWebService_WebServiceNearest"),String)
             End Get
         End Property
+        
+        <Global.System.Configuration.ApplicationScopedSettingAttribute(),  _
+         Global.System.Diagnostics.DebuggerNonUserCodeAttribute(),  _
+         Global.System.Configuration.DefaultSettingValueAttribute("Data Source=203.0.113.10,1433;Initial Catalog=POSTMANAGER;uid=sa;pwd=<password>")>  _
+        Public ReadOnly Property MS_DBConnectionString_POSTMANAGER() As String
+            Get
+                Return CType(Me("MS_DBConnectionString_POSTMANAGER"),String)
+            End Get
+        End Property
     End Class
 End Namespace
 
