@@ -49,13 +49,13 @@ Module Program
                             Dim Text As String = System.Text.Encoding.Unicode.GetString(Payload, Tds.HeadersLength(Payload), Payload.Length - Tds.HeadersLength(Payload))
                             RunBatch(Db, Transaction, PlainNames(Text), Reply)
                         Case Tds.TransactionManager
-                            Select Case BitConverter.ToUInt16(Payload, Tds.HeadersLength(Payload))
+                            Dim Request As UInt16 = BitConverter.ToUInt16(Payload, Tds.HeadersLength(Payload))
+                            Select Case Request
                                 Case 5
                                     Transaction = Db.BeginTransaction()
                                     Descriptor += 1
                                     Reply.TransactionChange(8, Descriptor)
                                 Case 7, 8
-                                    Dim Request As UInt16 = BitConverter.ToUInt16(Payload, Tds.HeadersLength(Payload))
                                     If Transaction IsNot Nothing Then
                                         If Request = 7 Then Transaction.Commit() Else Transaction.Rollback()
                                         Transaction.Dispose()
