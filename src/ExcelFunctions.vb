@@ -199,10 +199,10 @@ Failed:
                     YourData8 = excel.ActiveSheet.Range("O" & myrow).value
 
                     LastErrorPosition = "UploadList : Creating CRC"
-                    ' The checksum is the sum of character codes of the ID, column E, H to M, F
-                    ' and G, e.g. "A1" gives 65 + 49 = 114. Columns N and O are not part of it, so
-                    ' a change only there does not resend the row.
-                    CRC = getCRC(youridstatus & YourPostcode1 & YourData1 & YourData2 & YourData3 & YourData4 & YourData5 & YourData6 & YourPostcode2 & Postcode)
+                    ' The checksum is taken over the ID, column E, H to M, F and G, joined by "|"
+                    ' so a value moved to another column changes it. Columns N and O are not part
+                    ' of it, so a change only there does not resend the row.
+                    CRC = getCRC(youridstatus & "|" & YourPostcode1 & "|" & YourData1 & "|" & YourData2 & "|" & YourData3 & "|" & YourData4 & "|" & YourData5 & "|" & YourData6 & "|" & YourPostcode2 & "|" & Postcode)
 
                     ' A row whose checksum equals the value stored in column C is skipped without
                     ' calling the service.
@@ -212,7 +212,7 @@ Failed:
                             excel.ActiveSheet.Range("A" & myrow).value = "POSTED"
                             ' The checksum is written only after a successful post, so a failed
                             ' row keeps its old value and is sent again on the next run.
-                            excel.ActiveSheet.Range("C" & myrow).value = getCRC(youridstatus & YourPostcode1 & YourData1 & YourData2 & YourData3 & YourData4 & YourData5 & YourData6 & YourPostcode2 & Postcode)
+                            excel.ActiveSheet.Range("C" & myrow).value = getCRC(youridstatus & "|" & YourPostcode1 & "|" & YourData1 & "|" & YourData2 & "|" & YourData3 & "|" & YourData4 & "|" & YourData5 & "|" & YourData6 & "|" & YourPostcode2 & "|" & Postcode)
 
                         Else
                             GoTo RowFailed
@@ -350,31 +350,31 @@ Failed:
             excel.ActiveSheet.Range("D" & myrow).value = Sector
 
             Sector = HTMLGetSection("<postcode>", CurrentData, "</postcode>", 0, "")
-            yourid = yourid & Sector
+            yourid = yourid & "|" & Sector
             excel.ActiveSheet.Range("E" & myrow).value = Sector
 
             Sector = HTMLGetSection("<yourdata1>", CurrentData, "</yourdata1>", 0, "")
-            yourid = yourid & Sector
+            yourid = yourid & "|" & Sector
             excel.ActiveSheet.Range("H" & myrow).value = Sector
 
             Sector = HTMLGetSection("<yourdata2>", CurrentData, "</yourdata2>", 0, "")
-            yourid = yourid & Sector
+            yourid = yourid & "|" & Sector
             excel.ActiveSheet.Range("I" & myrow).value = Sector
 
             Sector = HTMLGetSection("<yourdata3>", CurrentData, "</yourdata3>", 0, "")
-            yourid = yourid & Sector
+            yourid = yourid & "|" & Sector
             excel.ActiveSheet.Range("J" & myrow).value = Sector
 
             Sector = HTMLGetSection("<yourdata4>", CurrentData, "</yourdata4>", 0, "")
-            yourid = yourid & Sector
+            yourid = yourid & "|" & Sector
             excel.ActiveSheet.Range("K" & myrow).value = Sector
 
             Sector = HTMLGetSection("<yourdata5>", CurrentData, "</yourdata5>", 0, "")
-            yourid = yourid & Sector
+            yourid = yourid & "|" & Sector
             excel.ActiveSheet.Range("L" & myrow).value = Sector
 
             Sector = HTMLGetSection("<yourdata6>", CurrentData, "</yourdata6>", 0, "")
-            yourid = yourid & Sector
+            yourid = yourid & "|" & Sector
             excel.ActiveSheet.Range("M" & myrow).value = Sector
 
             Sector = HTMLGetSection("<yourdata7>", CurrentData, "</yourdata7>", 0, "")
@@ -386,14 +386,16 @@ Failed:
             excel.ActiveSheet.Range("O" & myrow).value = Sector
 
             Sector = HTMLGetSection("<type>", CurrentData, "</type>", 0, "")
-            yourid = yourid & Sector
+            yourid = yourid & "|" & Sector
             excel.ActiveSheet.Range("F" & myrow).value = Sector
 
             Sector = HTMLGetSection("<area>", CurrentData, "</area>", 0, "")
-            yourid = yourid & Sector
+            yourid = yourid & "|" & Sector
             excel.ActiveSheet.Range("G" & myrow).value = Sector
 
-            ' The stored checksum covers the downloaded values in the order they were read here.
+            ' The stored checksum covers the downloaded values in the order they were read here,
+            ' joined by "|" as UploadList joins them. Your data 7 and 8 get no separator, so while
+            ' they are empty the checksum is the one UploadList takes.
             excel.ActiveSheet.Range("C" & myrow).value = getCRC(yourid)
 
             CurrentData = HTMLGetSection("<record>", GetAllListID, "</record>", -1, "")
@@ -415,14 +417,15 @@ Failed:
     End Sub
 
     ''' <summary>
-    ''' Plain sum of character codes held in a Long. Empty input gives 0.
+    ''' Sum of character codes, each times its position, held in a Long, so swapped characters
+    ''' change it. Empty input gives 0.
     ''' </summary>
     Public Function getCRC(ByVal Line As String)
         Dim I As Long
         Dim CRC As Long
 
         For I = 1 To Len(Line)
-            CRC = CRC + Asc(Mid(Line, I, 1))
+            CRC = CRC + I * Asc(Mid(Line, I, 1))
         Next
 
         getCRC = CRC

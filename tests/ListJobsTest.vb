@@ -10,7 +10,7 @@ Public Class ListJobsTest
     Public Sub UploadDataPostsDeletesAndSkipsRows()
         Jobs.NewCompany(601, "pw")
         AddEntry(601, 1, 4, "SW1A 2AA")
-        Dim SentBefore As String = New ExcelFunctions().getCRC("2ZZ1 1ZZ").ToString()
+        Dim SentBefore As String = New ExcelFunctions().getCRC("2|ZZ1 1ZZ||||||||").ToString()
         Jobs.NewWorkbook(601, "pw", "List", "D4", "1",
                          "D11", "1", "E11", "sw1a 1aa", "F11", "A", "H11", "Palace",
                          "D12", "4", "B12", "x", "E12", "SW1A 2AA",
@@ -19,7 +19,7 @@ Public Class ListJobsTest
         Dim Boxes As List(Of String) = Jobs.Run(AddressOf New ExcelFunctions().UploadList)
         Assert.Contains(Boxes, Function(Box) Box.Contains("Done!"))
         Assert.Equal("POSTED", Jobs.Cell("List", "A11"))
-        Assert.Equal(New ExcelFunctions().getCRC("1SW1A 1AAPalaceA").ToString(), Jobs.Cell("List", "C11"))
+        Assert.Equal(New ExcelFunctions().getCRC("1|SW1A 1AA|Palace||||||A|").ToString(), Jobs.Cell("List", "C11"))
         Assert.Equal("2", Jobs.Cell("List", "D12"))
         Assert.Equal("", Jobs.Cell("List", "A12"))
         Assert.Equal("3", Jobs.Cell("List", "D13"))
@@ -27,6 +27,14 @@ Public Class ListJobsTest
         Assert.Equal("", Jobs.Cell("List", "D14"))
         Assert.Equal("1|SW1A 1AA|A|Palace", Jobs.Sql("SELECT NLYourID, NLPostCode, NLType, NLYourData1 FROM NearestList WHERE NLCOID=601"))
         Assert.Equal({"1", "1", "100"}, {Jobs.Cell("List", "D6"), Jobs.Cell("List", "D7"), Jobs.Cell("List", "D8")})
+
+        ' Two letters swapped, or the value moved to the next column, is sent again.
+        Dim Sent As String = Jobs.Cell("List", "C11")
+        For Each Edit As String() In {New String() {"H11", "Palcae"}, New String() {"I11", "Palace"}}
+            Jobs.NewWorkbook(601, "pw", "List", "D4", "1", "D11", "1", "E11", "SW1A 1AA", "F11", "A", Edit(0), Edit(1), "C11", Sent)
+            Jobs.Run(AddressOf New ExcelFunctions().UploadList)
+            Assert.Equal("POSTED", Jobs.Cell("List", "A11"))
+        Next
     End Sub
 
     <Fact>
@@ -69,7 +77,7 @@ Public Class ListJobsTest
         Jobs.NewWorkbook(603, "pw", "List", "D4", "1", "D15", "99", "A15", "POSTED")
         Jobs.Run(AddressOf New ExcelFunctions().ReadDataToSheet)
         Assert.Equal({"7", "M1 1AE", "B", "LN", "Mill"}, {Jobs.Cell("List", "D11"), Jobs.Cell("List", "E11"), Jobs.Cell("List", "F11"), Jobs.Cell("List", "G11"), Jobs.Cell("List", "H11")})
-        Assert.Equal(New ExcelFunctions().getCRC("7M1 1AEMillBLN").ToString(), Jobs.Cell("List", "C11"))
+        Assert.Equal(New ExcelFunctions().getCRC("7|M1 1AE|Mill||||||B|LN").ToString(), Jobs.Cell("List", "C11"))
         Assert.Equal("9", Jobs.Cell("List", "D12"))
         Assert.Equal("", Jobs.Cell("List", "D15"))
         Assert.Equal("", Jobs.Cell("List", "A15"))
