@@ -37,9 +37,8 @@ Module Globals
                 ' False.
                 WriteTextToFile = False
                 If Filename <> "" Then
-                    ' OpenOrCreate does not truncate, so bytes of an existing file past the new
-                    ' text remain.
-                    myStream = New System.IO.FileStream(Filename, IO.FileMode.OpenOrCreate)
+                    ' Create truncates an existing file, so no bytes of older, longer text remain.
+                    myStream = New System.IO.FileStream(Filename, IO.FileMode.Create)
                     sw = New System.IO.StreamWriter(myStream)
                     sw.AutoFlush = True
                     If Line1 <> "" Then
@@ -54,6 +53,8 @@ Module Globals
                 End If
                 Exit Do
             Catch ex As Exception
+                ' The stream of a failed attempt is closed, so the next one is not locked out by it.
+                If Not myStream Is Nothing Then myStream.Close()
                 ' There are up to 10 attempts with no pause between them.
                 I = I + 1
                 If I >= 10 Then
@@ -102,7 +103,8 @@ Module Globals
             ExecuteSQL_MS = Command.ExecuteNonQuery
             Trans.Commit()
         Catch exSQL As System.Data.SqlClient.SqlException
-            If ignorePirmaryKeyViolation And exSQL.ErrorCode = &H80131904 Then
+            ' 2627 is SQL Server's number for a primary key violation.
+            If ignorePirmaryKeyViolation And exSQL.Number = 2627 Then
             Else
                 ErrorString = ""
                 For I As Integer = 0 To exSQL.Errors.Count - 1

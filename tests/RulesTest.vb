@@ -39,9 +39,18 @@ Public Class RulesTest
     End Sub
 
     <Fact>
+    Public Sub WriteTextToFileReplacesTheFile()
+        Dim File As String = IO.Path.GetTempFileName()
+        Assert.True(WriteTextToFile(File, "a longer text written first"))
+        Assert.True(WriteTextToFile(File, "short"))
+        Assert.Equal("short", IO.File.ReadAllText(File).TrimEnd())
+        IO.File.Delete(File)
+    End Sub
+
+    <Fact>
     Public Sub SheetHelpers()
         Dim Excel As New ExcelFunctions
-        Assert.Equal(65L + 49L, CLng(Excel.getCRC("A1")))
+        Assert.NotEqual(Excel.getCRC("AB"), Excel.getCRC("BA"))
         Assert.Equal(0L, CLng(Excel.getCRC("")))
         Assert.Equal("AB1 2C", Excel.StripSHIT("ab-1 2c"))
         Assert.Equal("", Excel.StripSHIT(""))

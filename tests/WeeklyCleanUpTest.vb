@@ -26,6 +26,9 @@ Public Class WeeklyCleanUpTest
         Dim Boxes As List(Of String) = Jobs.Run(Sub() ExecuteSQL_MS("UPDATE [Company] SET CO_NearestCount=5 WHERE COID=802; UPDATE NoSuchTable SET x=1;", MS_DBConnectionString_POSTMANAGER))
         Assert.Contains(Boxes, Function(Box) Box.Contains("Error SQL Message = ") AndAlso Box.Contains("nosuchtable"))
         Assert.Equal("0", Jobs.Sql("SELECT CO_NearestCount FROM Company WHERE COID=802"))
+        ' Ignoring primary key violations does not hide other errors.
+        Boxes = Jobs.Run(Sub() ExecuteSQL_MS("UPDATE NoSuchTable SET x=1;", MS_DBConnectionString_POSTMANAGER, 0, 0, 1))
+        Assert.Contains(Boxes, Function(Box) Box.Contains("nosuchtable"))
     End Sub
 
 End Class
