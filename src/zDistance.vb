@@ -26,11 +26,11 @@ Public Class zDistance
 	Public Function acos(ByRef Rad)
 		Dim returnVar As Object = 0
 
-		' Exactly 1 keeps the default 0 and exactly -1 returns pi, because Sqrt(1 - Rad*Rad) is
-		' zero there.
-		If Math.Abs(Rad) <> 1 Then
+		' 1 or more keeps the default 0 and -1 or less returns pi, because Sqrt(1 - Rad*Rad) is
+		' zero there, or NaN where rounding takes Rad just past 1 or -1.
+		If Math.Abs(Rad) < 1 Then
 			returnVar = pi / 2 - Math.Atan(Rad / Math.Sqrt(1 - Rad * Rad))
-		ElseIf Rad = -1 Then
+		ElseIf Rad < 0 Then
 			returnVar = pi
 		End If
 

@@ -287,14 +287,6 @@ Public Class zNearestWebService
         Dim NumberOfPages As Long
         Dim LastRow As Long
 
-        'temp override for my list 
-        If ListID > 100 Then
-            ListID = ListID - 100
-            COID = 16210
-            Password = "YOUR_PASSWORD"
-            DataKey = "YOUR_DATA_KEY"
-        End If
-
 
         Dim AreaCode As String = ""
         'Handle Area Code param
@@ -324,10 +316,13 @@ Public Class zNearestWebService
                 Dim Dist As Double
                 Dim MilesWithin As Double
                 Dim KmWithin As Double
-                ' The result is added to and subtracted from raw longitude and latitude to form a
-                ' rough search box. For example, WithinKM 10 gives a box of ±0.091 around the
-                ' target. Rows inside the box are then checked exactly at the distance test below.
+                ' The result is added to and subtracted from raw latitude to form a rough search
+                ' box. For example, WithinKM 10 gives ±0.091 around the target. A degree of
+                ' longitude shrinks with the cosine of the latitude, so the longitude margin is
+                ' widened by it. Rows inside the box are then checked exactly at the distance test
+                ' below.
                 MilesWithin = WithinKM * 0.0091
+                Dim LongitudeWithin As Double = MilesWithin / Math.Cos(LatitudeX * Math.PI / 180)
 
 
 
@@ -336,8 +331,8 @@ Public Class zNearestWebService
                 ' with a distance of 0.
                 If AreaCode = "" Then
                     SQL = "SELECT NearestList.* FROM NearestList WHERE ("
-                    SQL = SQL & "((NLLongitude)>" & LongitudeX - (MilesWithin) & ") and ((NLLongitude)<" & LongitudeX + MilesWithin & ") and "
-                    SQL = SQL & "((NLLatitude)>" & LatitudeX - (MilesWithin) & ") and ((NLLatitude)<" & LatitudeX + MilesWithin & ")"
+                    SQL = SQL & "((NLLongitude)>" & (LongitudeX - LongitudeWithin).ToString(Globalization.CultureInfo.InvariantCulture) & ") and ((NLLongitude)<" & (LongitudeX + LongitudeWithin).ToString(Globalization.CultureInfo.InvariantCulture) & ") and "
+                    SQL = SQL & "((NLLatitude)>" & (LatitudeX - MilesWithin).ToString(Globalization.CultureInfo.InvariantCulture) & ") and ((NLLatitude)<" & (LatitudeX + MilesWithin).ToString(Globalization.CultureInfo.InvariantCulture) & ")"
                     SQL = SQL & " and NLCOID=" & COID & " and NLListID=" & ListID & ");"
                 Else
                     SQL = "SELECT NearestList.* FROM NearestList WHERE ("
@@ -377,13 +372,13 @@ Public Class zNearestWebService
                             ' in read order. For example, 3.4 km on the 7th match gives
                             ' "0000300006". Any change to the pipe-separated fields or their order
                             ' must be mirrored in the ExtractCode reads in the page loop.
-                            KeyList.Add(Format(Dist, "00000") & Format(rec2Count, "00000"), Results("NLYourID") & "|" & Results("NLYourData1") & "|" & Results("NLYourData2") & "|" & Results("NLYourData3") & "|" & Results("NLYourData4") & "|" & Results("NLYourData5") & "|" & Results("NLYourData6") & "|" & Results("NLLatitude") & "|" & Results("NLLongitude") & "|" & Results("NLPostCode") & "|" & Format(Results("NLDataAdded"), "yyyyMMdd") & "|" & Results("NLType") & "|" & Format(Dist, "###0.0"))
+                            KeyList.Add(Format(Dist, "00000") & Format(rec2Count, "00000"), Results("NLYourID") & "|" & Results("NLYourData1") & "|" & Results("NLYourData2") & "|" & Results("NLYourData3") & "|" & Results("NLYourData4") & "|" & Results("NLYourData5") & "|" & Results("NLYourData6") & "|" & CDbl(Results("NLLatitude")).ToString(Globalization.CultureInfo.InvariantCulture) & "|" & CDbl(Results("NLLongitude")).ToString(Globalization.CultureInfo.InvariantCulture) & "|" & Results("NLPostCode") & "|" & Format(Results("NLDataAdded"), "yyyyMMdd") & "|" & Results("NLType") & "|" & Format(Dist, "###0.0"))
                             rec2Count = rec2Count + 1
                         End If
                     Else
                         ' In area mode the order is alphabetical by postcode. The match number
                         ' again keeps keys unique when postcodes repeat.
-                        KeyList.Add(Results("NLPostCode") & Format(rec2Count, "00000"), Results("NLYourID") & "|" & Results("NLYourData1") & "|" & Results("NLYourData2") & "|" & Results("NLYourData3") & "|" & Results("NLYourData4") & "|" & Results("NLYourData5") & "|" & Results("NLYourData6") & "|" & Results("NLLatitude") & "|" & Results("NLLongitude") & "|" & Results("NLPostCode") & "|" & Format(Results("NLDataAdded"), "yyyyMMdd") & "|" & Results("NLType") & "|0")
+                        KeyList.Add(Results("NLPostCode") & Format(rec2Count, "00000"), Results("NLYourID") & "|" & Results("NLYourData1") & "|" & Results("NLYourData2") & "|" & Results("NLYourData3") & "|" & Results("NLYourData4") & "|" & Results("NLYourData5") & "|" & Results("NLYourData6") & "|" & CDbl(Results("NLLatitude")).ToString(Globalization.CultureInfo.InvariantCulture) & "|" & CDbl(Results("NLLongitude")).ToString(Globalization.CultureInfo.InvariantCulture) & "|" & Results("NLPostCode") & "|" & Format(Results("NLDataAdded"), "yyyyMMdd") & "|" & Results("NLType") & "|0")
                         rec2Count = rec2Count + 1
                     End If
 
@@ -392,9 +387,6 @@ Public Class zNearestWebService
                 Results.Close()
                 Connection.Close()
                 zDistance = Nothing
-                If rec2Count > 0 Then
-                    rec2Count = rec2Count - 1
-                End If
                 'name the template to load
                 Dim zTemplate As New zTemplate
                 Dim LoopCount As Long
@@ -423,9 +415,8 @@ Public Class zNearestWebService
                 If PageSize = 0 Then
                     PageSize = 1
                 End If
-                ' The division produces a Double, and assigning it to a Long rounds to nearest
-                ' even. For example, 2.4 becomes 2, 2.5 becomes 2 and 3.5 becomes 4.
-                NumberOfPages = rec2Count / PageSize
+                ' A part page counts as a page, so 15 matches at 10 a page make 2 pages.
+                NumberOfPages = Math.Ceiling(rec2Count / PageSize)
 
                 If TypeOfCall = "TMP" Or TypeOfCall = "MAP" Then
                     zTemplate.load(COID, TemplateID)
@@ -443,7 +434,7 @@ Public Class zNearestWebService
                 ' StartKey is a zero-based index into KeyList. With PageSize 10, page 1 starts at
                 ' index 0 and page 2 at index 10.
                 StartKey = (PageNumber - 1) * PageSize
-                LoopCount = KeyList.Count - 1
+                LoopCount = KeyList.Count
                 counter = StartKey
 
                 LastRow = PageNumber * PageSize
@@ -531,8 +522,8 @@ Public Class zNearestWebService
 
 
                 ' With a type filter, the reported count is counter2 - 1, which is the number of
-                ' rows shown on this page only. Without a filter, it is rec2Count as adjusted
-                ' after the read loop.
+                ' rows shown on this page only. Without a filter, it is rec2Count, the number of
+                ' matches.
                 If TypeFilter <> "" Then
                     rec2Count = counter2 - 1
                 End If
