@@ -86,7 +86,7 @@ Public Class zGoogleMap
 
       ' Maps API v2 needs setCenter before overlays are added, so this must stay ahead of every
       ' addOverlay, including the target pin.
-      GoogleMapCode = GoogleMapCode & "map.setCenter(new GLatLng(" & TargetLatitude & ", " & TargetLongitude & "), " & ZoomLevel & "); " & vbCrLf & vbCrLf
+      GoogleMapCode = GoogleMapCode & "map.setCenter(new GLatLng(" & TargetLatitude.ToString(Globalization.CultureInfo.InvariantCulture) & ", " & TargetLongitude.ToString(Globalization.CultureInfo.InvariantCulture) & "), " & ZoomLevel & "); " & vbCrLf & vbCrLf
 
       If Template.NTMapIconsLocation <> "" Then
 
@@ -196,8 +196,11 @@ Public Class zGoogleMap
       GoogleMapCode = GoogleMapCode & "// to the given index." & vbCrLf
       GoogleMapCode = GoogleMapCode & "function createMarker(point, index, iconlocation, details) {" & vbCrLf
       GoogleMapCode = GoogleMapCode & "   // Create a lettered icon for this point using our icon class" & vbCrLf
-      GoogleMapCode = GoogleMapCode & "   var icon = new GIcon(baseicon);" & vbCrLf
-      If Template.NTUseNumberedPins = True Or TypeFilter <> "" Then
+      ' baseicon and the icon images exist only with an icons location, so without one the pins
+      ' keep the API's default icon.
+      GoogleMapCode = GoogleMapCode & "   var icon = new GIcon(" & If(Template.NTMapIconsLocation <> "", "baseicon", "G_DEFAULT_ICON") & ");" & vbCrLf
+      If Template.NTMapIconsLocation = "" Then
+      ElseIf Template.NTUseNumberedPins = True Or TypeFilter <> "" Then
         GoogleMapCode = GoogleMapCode & "   icon.image = iconlocation;" & vbCrLf
       Else
         GoogleMapCode = GoogleMapCode & "   icon.image = """ & Template.NTMapIconsLocation & "/icon.png"";" & vbCrLf
@@ -224,6 +227,8 @@ Public Class zGoogleMap
 
         Dim details As String
         details = Template.NTMapTargetPin_Details
+        ' As in GetContents, the text is made safe to sit inside a double-quoted JavaScript string.
+        details = details.Replace("""", "'").Replace("\", "\\").Replace(vbCr, "\r").Replace(vbLf, "\n").Replace(ChrW(&H2028), "\u2028").Replace(ChrW(&H2029), "\u2029").Replace("<", "\x3C")
 
         'create specific function for the target postcode pin
         'so we need to add the apropriate code for the target postcode here
@@ -246,7 +251,7 @@ Public Class zGoogleMap
 
         ' The target pin is added in the header, before any pin from SetDetails. The 0 and "" fill
         ' the index and iconlocation parameters, which createTargetMarker does not use.
-        GoogleMapCode = GoogleMapCode & "map.addOverlay(createTargetMarker(new GLatLng(" & TargetLatitude & "," & TargetLongitude & "), 0, """", """ & details & """));" & vbCrLf
+        GoogleMapCode = GoogleMapCode & "map.addOverlay(createTargetMarker(new GLatLng(" & TargetLatitude.ToString(Globalization.CultureInfo.InvariantCulture) & "," & TargetLongitude.ToString(Globalization.CultureInfo.InvariantCulture) & "), 0, """", """ & details & """));" & vbCrLf
       End If
       GoogleMapCode = GoogleMapCode & vbCrLf
 
@@ -300,7 +305,7 @@ Public Class zGoogleMap
           iconnumber = Rank
           GoogleMapCodePins = "map.addOverlay(createMarker(new GLatLng(" & NLLatitude & "," & NLLongitude & "), " & Rank & ", """ & Template.NTMapIconsLocation & "/icon" & iconnumber & ".png"", " & GetInfoWindowContents(Template, DetailsContents, TabDetails2, TabDetails3, TabDetails4) & "));" & vbCrLf & GoogleMapCodePins
         Else
-          GoogleMapCodePins = "map.addOverlay(createMarker(new GLatLng(" & NLLatitude & "," & NLLongitude & "), " & Rank & ", """", " & GetInfoWindowContents(Template, DetailsContents, TabDetails2, TabDetails3, TabDetails4) & "));" & vbCrLf & GoogleMapCodePins
+          GoogleMapCodePins = "map.addOverlay(createMarker(new GLatLng(" & NLLatitude & "," & NLLongitude & "), " & Rank & ", """ & Template.NTMapIconsLocation & "/icon.png"", " & GetInfoWindowContents(Template, DetailsContents, TabDetails2, TabDetails3, TabDetails4) & "));" & vbCrLf & GoogleMapCodePins
         End If
       End If
 
@@ -346,7 +351,7 @@ Public Class zGoogleMap
       msg = msg.Replace("_longitude_", NLLongitude)
       msg = msg.Replace("_postcode_", NLPostCode)
       msg = msg.Replace("_dateadded_", NLDataAdded)
-      msg = msg.Replace("_yourid_", NLType)
+      msg = msg.Replace("_type_", NLType)
       msg = msg.Replace("_rank_", Rank)
       msg = msg.Replace("_alphcount_", RankChar)
       msg = msg.Replace("_km_", km)

@@ -118,7 +118,7 @@ Public Class zTemplate
             If A <> CurrentPageNo Then PageLinks = PageLinks & GetUrlForPage(A, TargetPostcode, "[" & A & "]") & " "
         Next
 
-        HTML = HTML.Replace("_pageselection_ ", PageLinks)
+        HTML = HTML.Replace("_pageselection_", PageLinks)
 
     End Sub
 
@@ -177,7 +177,7 @@ Public Class zTemplate
         GetTemplateDetails = GetTemplateDetails.Replace("_longitude_", NLLongitude)
         GetTemplateDetails = GetTemplateDetails.Replace("_postcode_", NLPostCode)
         GetTemplateDetails = GetTemplateDetails.Replace("_dateadded_", NLDataAdded)
-        GetTemplateDetails = GetTemplateDetails.Replace("_yourid_", NLType)
+        GetTemplateDetails = GetTemplateDetails.Replace("_type_", NLType)
         GetTemplateDetails = GetTemplateDetails.Replace("_rank_", Rank)
         GetTemplateDetails = GetTemplateDetails.Replace("_alphcount_", RankChar)
         GetTemplateDetails = GetTemplateDetails.Replace("_km_", km)
