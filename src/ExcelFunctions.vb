@@ -212,7 +212,7 @@ Failed:
                             excel.ActiveSheet.Range("A" & myrow).value = "POSTED"
                             ' The checksum is written only after a successful post, so a failed
                             ' row keeps its old value and is sent again on the next run.
-                            excel.ActiveSheet.Range("C" & myrow).value = getCRC(youridstatus & "|" & YourPostcode1 & "|" & YourData1 & "|" & YourData2 & "|" & YourData3 & "|" & YourData4 & "|" & YourData5 & "|" & YourData6 & "|" & YourPostcode2 & "|" & Postcode)
+                            excel.ActiveSheet.Range("C" & myrow).value = CRC
 
                         Else
                             GoTo RowFailed
