@@ -15,7 +15,7 @@ Public Class ExcelFunctions
         excel = GetObject(, "Excel.Application")
 
         LastErrorPosition = "ImportTemplate : Initialisation of Web Service, firewall or internet problems."
-        Dim objectiveList As New zNearestWebService
+        Dim NearestService As New zNearestWebService
 
         LastErrorPosition = "ImportTemplate : Reading Settings sheet.  Have you renamed it, moved the data or in edit mode?"
         ' Account number and password come from the Settings sheet. Every other value is read from
@@ -24,49 +24,49 @@ Public Class ExcelFunctions
         Dim YourPassword As String = excel.sheets("Settings").Range("C6").value
 
         LastErrorPosition = "ImportTemplate : Reading Template sheet.  Have you moved the data?"
-        Dim ListID As Long = excel.ActiveSheet.Range("C5").value
-        Dim YourName As String = excel.ActiveSheet.Range("C7").value
-        Dim YourID As String = excel.ActiveSheet.Range("C8").value
-        Dim YourData1 As String = excel.ActiveSheet.Range("C9").value
-        Dim YourData2 As String = excel.ActiveSheet.Range("C14").value
-        Dim YourData3 As String = excel.ActiveSheet.Range("C16").value
-        Dim YourData4 As String = excel.ActiveSheet.Range("C17").value
-        Dim YourData5 As String = excel.ActiveSheet.Range("C18").value
-        Dim YourData6 As Object = excel.ActiveSheet.Range("C19").value
-        Dim YourData7 As String = excel.ActiveSheet.Range("C20").value
-        Dim YourData8 As String = excel.ActiveSheet.Range("C22").value
-        Dim GoogleImport As String = excel.ActiveSheet.Range("C23").value
-        Dim GoogleMap As String = excel.ActiveSheet.Range("C24").value
-        Dim MapWidth As String = excel.ActiveSheet.Range("C26").value
-        Dim MapHeight As String = excel.ActiveSheet.Range("C27").value
-        Dim MapZoom As String = excel.ActiveSheet.Range("C28").value
-        Dim MapLegend As String = excel.ActiveSheet.Range("C29").value
-        Dim MapType As String = excel.ActiveSheet.Range("C11").value
-        Dim Mappoints As Object = excel.ActiveSheet.Range("C10").value
+        Dim TemplateID As Long = excel.ActiveSheet.Range("C5").value
+        Dim HeaderTemplate As String = excel.ActiveSheet.Range("C7").value
+        Dim DetailsTemplate As String = excel.ActiveSheet.Range("C8").value
+        Dim FooterTemplate As String = excel.ActiveSheet.Range("C9").value
+        Dim MapIconsLocation As String = excel.ActiveSheet.Range("C14").value
+        Dim ShowTargetPinText As String = excel.ActiveSheet.Range("C16").value
+        Dim ShowShadowOnPinsText As String = excel.ActiveSheet.Range("C17").value
+        Dim UseNumberedPinsText As String = excel.ActiveSheet.Range("C18").value
+        Dim UseTypeFilterPinsText As Object = excel.ActiveSheet.Range("C19").value
+        Dim MapTargetPin_Details As String = excel.ActiveSheet.Range("C20").value
+        Dim Target_PinIcon_Details As String = excel.ActiveSheet.Range("C22").value
+        Dim Included_PinIcon_Details As String = excel.ActiveSheet.Range("C23").value
+        Dim FilteredOut_PinIcon_Details As String = excel.ActiveSheet.Range("C24").value
+        Dim MapTabTemplate1 As String = excel.ActiveSheet.Range("C26").value
+        Dim MapTabTemplate2 As String = excel.ActiveSheet.Range("C27").value
+        Dim MapTabTemplate3 As String = excel.ActiveSheet.Range("C28").value
+        Dim MapTabTemplate4 As String = excel.ActiveSheet.Range("C29").value
+        Dim ExtraFlags As String = excel.ActiveSheet.Range("C11").value
+        Dim NextPageURL As Object = excel.ActiveSheet.Range("C10").value
 
-        Dim GoogleImport2 As Boolean = False
-        Dim GoogleMap2 As Boolean = False
-        Dim MapLegend2 As Boolean = False
-        Dim MapPoints2 As Boolean = False
+        Dim ShowTargetPin As Boolean = False
+        Dim ShowShadowOnPins As Boolean = False
+        Dim UseNumberedPins As Boolean = False
+        Dim UseTypeFilterPins As Boolean = False
 
         ' Only the first character matters, case-insensitive. "Yes" and "y" give True, while blank
         ' or anything else gives False.
-        If UCase(Left(YourData3, 1)) = "Y" Then GoogleImport2 = True
-        If UCase(Left(YourData4, 1)) = "Y" Then GoogleMap2 = True
-        If UCase(Left(YourData5, 1)) = "Y" Then MapLegend2 = True
-        If UCase(Left(YourData6, 1)) = "Y" Then MapPoints2 = True
+        If UCase(Left(ShowTargetPinText, 1)) = "Y" Then ShowTargetPin = True
+        If UCase(Left(ShowShadowOnPinsText, 1)) = "Y" Then ShowShadowOnPins = True
+        If UCase(Left(UseNumberedPinsText, 1)) = "Y" Then UseNumberedPins = True
+        If UCase(Left(UseTypeFilterPinsText, 1)) = "Y" Then UseTypeFilterPins = True
 
         Dim LastError As String = ""
 
         LastErrorPosition = "ImportTemplate : Calling web service"
-        If objectiveList.SetTempateWithGoogleDetails(COID, ListID, YourPassword, LastError, YourName, YourID, YourData1, Mappoints, YourData2, GoogleImport2, GoogleMap2, MapLegend2, MapPoints2, YourData7, YourData8, GoogleImport, GoogleMap, MapWidth, MapHeight, MapZoom, MapLegend, MapType) Then
+        If NearestService.SetTempateWithGoogleDetails(COID, TemplateID, YourPassword, LastError, HeaderTemplate, DetailsTemplate, FooterTemplate, NextPageURL, MapIconsLocation, ShowTargetPin, ShowShadowOnPins, UseNumberedPins, UseTypeFilterPins, MapTargetPin_Details, Target_PinIcon_Details, Included_PinIcon_Details, FilteredOut_PinIcon_Details, MapTabTemplate1, MapTabTemplate2, MapTabTemplate3, MapTabTemplate4, ExtraFlags) Then
             MsgBox("Updated!", MsgBoxStyle.SystemModal)
         Else
             MsgBox("Failed update:" & LastError, MsgBoxStyle.SystemModal)
         End If
 
 exitsub:
-        objectiveList = Nothing
+        NearestService = Nothing
         excel = Nothing
         Exit Sub
 
@@ -105,34 +105,31 @@ Failed:
         excel = GetObject(, "Excel.Application")
 
         LastErrorPosition = "UploadList : Initialisation of Web Service, firewall or internet problems."
-        Dim objectiveList As New zNearestWebService
+        Dim NearestService As New zNearestWebService
 
         LastErrorPosition = "UploadList : Reading Settings sheet.  Have you renamed it, moved the data or in edit mode?"
         Dim COID As Long = excel.sheets("Settings").Range("C4").value
         Dim YourPassword As String = excel.sheets("Settings").Range("C6").value
-        Dim WebSite As String = excel.sheets("Settings").Range("C8").value
+        Dim DataKey As String = excel.sheets("Settings").Range("C8").value
 
         LastErrorPosition = "UploadList : Reading List sheet.  Have you moved the data?"
         Dim ListID As Long = excel.ActiveSheet.Range("D4").value
 
         Dim LastError As String = ""
 
-        Dim youridstatus As Long
+        Dim youridnumber As Long
         Dim myrow As Long
 
         ' StopFlg is cleared first so a stop request left over from an earlier run does not end
         ' this one at once.
         StopFlg = 0
         myrow = 11 'start row
-        Dim yourid As String = ""
 
-        Dim setstatus As String = ""
-
-        Dim isCHECKED As String = excel.ActiveSheet.Range("D" & myrow).value
+        Dim yourid As String = excel.ActiveSheet.Range("D" & myrow).value
 
         ' Rows are processed from row 11 down to the first empty ID in column D. A gap in column D
         ' ends the upload there.
-        Do Until isCHECKED = ""
+        Do Until yourid = ""
             'Reset status
             excel.ActiveSheet.Range("A" & myrow).select()
             ' The status cell is cleared first so a message from an earlier run is not left on a
@@ -142,10 +139,10 @@ Failed:
 
             LastErrorPosition = "UploadList : Your ID must be a unique number"
             ' Val reads leading digits and gives 0 for text without them, e.g. "12abc" becomes 12.
-            youridstatus = Val(isCHECKED)
+            youridnumber = Val(yourid)
             Select Case UCase(excel.ActiveSheet.Range("B" & myrow).value)
                 Case "X"   'delete
-                    If objectiveList.RemoveEntryFromList(COID, ListID, YourPassword, LastError, youridstatus) = False Then
+                    If NearestService.RemoveEntryFromList(COID, ListID, YourPassword, LastError, youridnumber) = False Then
                         excel.ActiveSheet.Range("A" & myrow).value = LastError
                         ' A failed delete stops the whole run, unlike a failed add, which only
                         ' marks its row and moves on. Totals are still refreshed afterwards.
@@ -157,34 +154,34 @@ Failed:
                         excel.Selection.Delete(Shift:=-4162)
                     End If
                 Case Else  'add or update
-                    Dim YourPostcode1 As String
-                    Dim YourPostcode2 As String
                     Dim Postcode As String
+                    Dim Type As String
+                    Dim Area As String
                     Dim CRC As Long
                     Dim YourData1, YourData2, YourData3, YourData4, YourData5, YourData6, YourData7, YourData8 As String
 
                     LastErrorPosition = "UploadList : reading row " & myrow & " please check you have no errors in sheet or strange values in row"
 
-                    YourPostcode1 = excel.ActiveSheet.Range("E" & myrow).value
-                    YourPostcode1 = Trim(YourPostcode1)
+                    Postcode = excel.ActiveSheet.Range("E" & myrow).value
+                    Postcode = Trim(Postcode)
                     ' After trimming, StripSHIT upper-cases and keeps only letters, digits and
                     ' spaces, e.g. "ab-1 2c" becomes "AB1 2C". The 8-character limit applies to
                     ' that result.
-                    YourPostcode1 = StripSHIT(YourPostcode1)
+                    Postcode = StripSHIT(Postcode)
 
-                    If Len(YourPostcode1) > 8 Then
+                    If Len(Postcode) > 8 Then
                         LastError = "Postcode must not be longer than 8 chars"
                         GoTo RowFailed
                     End If
 
-                    YourPostcode2 = excel.ActiveSheet.Range("F" & myrow).value
-                    If Len(YourPostcode2) > 50 Then
+                    Type = excel.ActiveSheet.Range("F" & myrow).value
+                    If Len(Type) > 50 Then
                         LastError = "Postcode must not be longer than 50 chars"
                         GoTo RowFailed
                     End If
 
-                    Postcode = excel.ActiveSheet.Range("G" & myrow).value
-                    If Len(Postcode) > 2 Then
+                    Area = excel.ActiveSheet.Range("G" & myrow).value
+                    If Len(Area) > 2 Then
                         LastError = "Postcode must not be longer than 2 chars"
                         GoTo RowFailed
                     End If
@@ -202,13 +199,13 @@ Failed:
                     ' The checksum is taken over the ID, column E, H to M, F and G, joined by "|"
                     ' so a value moved to another column changes it. Columns N and O are not part
                     ' of it, so a change only there does not resend the row.
-                    CRC = getCRC(youridstatus & "|" & YourPostcode1 & "|" & YourData1 & "|" & YourData2 & "|" & YourData3 & "|" & YourData4 & "|" & YourData5 & "|" & YourData6 & "|" & YourPostcode2 & "|" & Postcode)
+                    CRC = getCRC(youridnumber & "|" & Postcode & "|" & YourData1 & "|" & YourData2 & "|" & YourData3 & "|" & YourData4 & "|" & YourData5 & "|" & YourData6 & "|" & Type & "|" & Area)
 
                     ' A row whose checksum equals the value stored in column C is skipped without
                     ' calling the service.
                     If CRC <> excel.ActiveSheet.Range("C" & myrow).value Then
                         LastErrorPosition = "UploadList : Calling web service"
-                        If objectiveList.AddOrUpdateEntry(COID, WebSite, ListID, YourPassword, LastError, System.Environment.MachineName, YourPostcode1, CLng(isCHECKED), YourData1, YourData2, YourData3, YourData4, YourData5, YourData6, YourData7, YourData8, YourPostcode2, Postcode) = True Then
+                        If NearestService.AddOrUpdateEntry(COID, DataKey, ListID, YourPassword, LastError, System.Environment.MachineName, Postcode, CLng(yourid), YourData1, YourData2, YourData3, YourData4, YourData5, YourData6, YourData7, YourData8, Type, Area) = True Then
                             excel.ActiveSheet.Range("A" & myrow).value = "POSTED"
                             ' The checksum is written only after a successful post, so a failed
                             ' row keeps its old value and is sent again on the next run.
@@ -232,15 +229,15 @@ NextRow:
             Application.DoEvents()
             If StopFlg <> 0 Then Exit Do
 
-            isCHECKED = excel.ActiveSheet.Range("D" & myrow).value
+            yourid = excel.ActiveSheet.Range("D" & myrow).value
         Loop
 
-        UpdateTotals(objectiveList, COID, ListID, YourPassword)
+        UpdateTotals(NearestService, COID, ListID, YourPassword)
 
 exitsub:
         Beep()
         MsgBox("Done!", MsgBoxStyle.SystemModal)
-        objectiveList = Nothing
+        NearestService = Nothing
         excel = Nothing
         Exit Sub
 
@@ -257,7 +254,7 @@ Failed:
         excel = GetObject(, "Excel.Application")
 
         LastErrorPosition = "GetCurrentStatus : Initialisation of Web Service, firewall or internet problems."
-        Dim objectiveList As New zNearestWebService
+        Dim NearestService As New zNearestWebService
 
         LastErrorPosition = "GetCurrentStatus : Reading Settings sheet.  Have you renamed it, moved the data or in edit mode?"
         Dim COID As Long = excel.sheets("Settings").Range("C4").value
@@ -265,12 +262,12 @@ Failed:
 
         LastErrorPosition = "GetCurrentStatus : Reading List sheet.  Have you moved the data?"
         Dim ListID As Long = excel.ActiveSheet.Range("D4").value
-        UpdateTotals(objectiveList, COID, ListID, YourPassword)
+        UpdateTotals(NearestService, COID, ListID, YourPassword)
 
         MsgBox("Updated values!", MsgBoxStyle.SystemModal)
 
 exitsub:
-        objectiveList = Nothing
+        NearestService = Nothing
         excel = Nothing
         Exit Sub
 
@@ -286,22 +283,22 @@ Failed:
     ''' handler. D7 and D8 are written only when the first count is zero or more.
     ''' </summary>
     Private Sub UpdateTotals(ByVal WebService As zNearestWebService, ByVal COID As Long, ByVal ListID As Long, ByVal Password As String)
-        Dim mylongvar As Object
+        Dim ListCount As Object
         Dim LastError As String = ""
         Dim LastID As Long = 0
 
         LastErrorPosition = "UpdateTotals : Calling web service"
-        mylongvar = WebService.GetListCount(COID, ListID, Password, LastError, LastID)
+        ListCount = WebService.GetListCount(COID, ListID, Password, LastError, LastID)
         ' A negative count means the call failed, and LastError then holds the reason.
-        If mylongvar > -1 Then
+        If ListCount > -1 Then
             excel.ActiveSheet.Range("D8").value = LastID
-            excel.ActiveSheet.Range("D7").value = mylongvar
+            excel.ActiveSheet.Range("D7").value = ListCount
 
             ' A list ID of -1 requests the overall size. This call also overwrites LastID, but
             ' that value is not written to the sheet.
-            mylongvar = WebService.GetListCount(COID, -1, Password, LastError, LastID) 'get current size
+            ListCount = WebService.GetListCount(COID, -1, Password, LastError, LastID) 'get current size
 
-            excel.ActiveSheet.Range("D6").value = mylongvar
+            excel.ActiveSheet.Range("D6").value = ListCount
 
         Else
             MsgBox("Failed get value:" & LastError, MsgBoxStyle.SystemModal)
@@ -316,7 +313,7 @@ Failed:
         excel = GetObject(, "Excel.Application")
 
         LastErrorPosition = "ReadDataToSheet : Initialisation of Web Service, firewall or internet problems."
-        Dim objectiveList As New zNearestWebService
+        Dim NearestService As New zNearestWebService
 
         LastErrorPosition = "ReadDataToSheet : Reading Settings sheet.  Have you renamed it, moved the data or in edit mode?"
         Dim COID As Long = excel.sheets("Settings").Range("C4").value
@@ -326,13 +323,13 @@ Failed:
         Dim ListID As Long = excel.ActiveSheet.Range("D4").value
 
         Dim LastError As String = ""
-        Dim GetAllListID As String = objectiveList.GetAllInList(COID, ListID, YourPassword, LastError, "")
+        Dim AllRecords As String = NearestService.GetAllInList(COID, ListID, YourPassword, LastError, "")
         ' The loop runs until this returns an empty string. Each call with -1 must therefore yield
         ' the next record.
-        Dim CurrentData As String = HTMLGetSection("<record>", GetAllListID, "</record>", -1, "")
+        Dim CurrentData As String = HTMLGetSection("<record>", AllRecords, "</record>", -1, "")
         Dim myrow As Long = 11 'start row
-        Dim yourid As String = ""
-        Dim Sector As String = ""
+        Dim CRCText As String = ""
+        Dim FieldValue As String = ""
 
         UpdateStatus("", "Writing to sheet")
         ' Rows 11 to 9999 are emptied before writing, so rows left from a longer earlier list do
@@ -345,60 +342,60 @@ Failed:
             excel.ActiveSheet.Range("A" & myrow).select()
             excel.ActiveSheet.Range("B" & myrow).value = ""
 
-            Sector = HTMLGetSection("<yourid>", CurrentData, "</yourid>", 0, "")
-            yourid = Sector
-            excel.ActiveSheet.Range("D" & myrow).value = Sector
+            FieldValue = HTMLGetSection("<yourid>", CurrentData, "</yourid>", 0, "")
+            CRCText = FieldValue
+            excel.ActiveSheet.Range("D" & myrow).value = FieldValue
 
-            Sector = HTMLGetSection("<postcode>", CurrentData, "</postcode>", 0, "")
-            yourid = yourid & "|" & Sector
-            excel.ActiveSheet.Range("E" & myrow).value = Sector
+            FieldValue = HTMLGetSection("<postcode>", CurrentData, "</postcode>", 0, "")
+            CRCText = CRCText & "|" & FieldValue
+            excel.ActiveSheet.Range("E" & myrow).value = FieldValue
 
-            Sector = HTMLGetSection("<yourdata1>", CurrentData, "</yourdata1>", 0, "")
-            yourid = yourid & "|" & Sector
-            excel.ActiveSheet.Range("H" & myrow).value = Sector
+            FieldValue = HTMLGetSection("<yourdata1>", CurrentData, "</yourdata1>", 0, "")
+            CRCText = CRCText & "|" & FieldValue
+            excel.ActiveSheet.Range("H" & myrow).value = FieldValue
 
-            Sector = HTMLGetSection("<yourdata2>", CurrentData, "</yourdata2>", 0, "")
-            yourid = yourid & "|" & Sector
-            excel.ActiveSheet.Range("I" & myrow).value = Sector
+            FieldValue = HTMLGetSection("<yourdata2>", CurrentData, "</yourdata2>", 0, "")
+            CRCText = CRCText & "|" & FieldValue
+            excel.ActiveSheet.Range("I" & myrow).value = FieldValue
 
-            Sector = HTMLGetSection("<yourdata3>", CurrentData, "</yourdata3>", 0, "")
-            yourid = yourid & "|" & Sector
-            excel.ActiveSheet.Range("J" & myrow).value = Sector
+            FieldValue = HTMLGetSection("<yourdata3>", CurrentData, "</yourdata3>", 0, "")
+            CRCText = CRCText & "|" & FieldValue
+            excel.ActiveSheet.Range("J" & myrow).value = FieldValue
 
-            Sector = HTMLGetSection("<yourdata4>", CurrentData, "</yourdata4>", 0, "")
-            yourid = yourid & "|" & Sector
-            excel.ActiveSheet.Range("K" & myrow).value = Sector
+            FieldValue = HTMLGetSection("<yourdata4>", CurrentData, "</yourdata4>", 0, "")
+            CRCText = CRCText & "|" & FieldValue
+            excel.ActiveSheet.Range("K" & myrow).value = FieldValue
 
-            Sector = HTMLGetSection("<yourdata5>", CurrentData, "</yourdata5>", 0, "")
-            yourid = yourid & "|" & Sector
-            excel.ActiveSheet.Range("L" & myrow).value = Sector
+            FieldValue = HTMLGetSection("<yourdata5>", CurrentData, "</yourdata5>", 0, "")
+            CRCText = CRCText & "|" & FieldValue
+            excel.ActiveSheet.Range("L" & myrow).value = FieldValue
 
-            Sector = HTMLGetSection("<yourdata6>", CurrentData, "</yourdata6>", 0, "")
-            yourid = yourid & "|" & Sector
-            excel.ActiveSheet.Range("M" & myrow).value = Sector
+            FieldValue = HTMLGetSection("<yourdata6>", CurrentData, "</yourdata6>", 0, "")
+            CRCText = CRCText & "|" & FieldValue
+            excel.ActiveSheet.Range("M" & myrow).value = FieldValue
 
-            Sector = HTMLGetSection("<yourdata7>", CurrentData, "</yourdata7>", 0, "")
-            yourid = yourid & Sector
-            excel.ActiveSheet.Range("N" & myrow).value = Sector
+            FieldValue = HTMLGetSection("<yourdata7>", CurrentData, "</yourdata7>", 0, "")
+            CRCText = CRCText & FieldValue
+            excel.ActiveSheet.Range("N" & myrow).value = FieldValue
 
-            Sector = HTMLGetSection("<yourdata8>", CurrentData, "</yourdata8>", 0, "")
-            yourid = yourid & Sector
-            excel.ActiveSheet.Range("O" & myrow).value = Sector
+            FieldValue = HTMLGetSection("<yourdata8>", CurrentData, "</yourdata8>", 0, "")
+            CRCText = CRCText & FieldValue
+            excel.ActiveSheet.Range("O" & myrow).value = FieldValue
 
-            Sector = HTMLGetSection("<type>", CurrentData, "</type>", 0, "")
-            yourid = yourid & "|" & Sector
-            excel.ActiveSheet.Range("F" & myrow).value = Sector
+            FieldValue = HTMLGetSection("<type>", CurrentData, "</type>", 0, "")
+            CRCText = CRCText & "|" & FieldValue
+            excel.ActiveSheet.Range("F" & myrow).value = FieldValue
 
-            Sector = HTMLGetSection("<area>", CurrentData, "</area>", 0, "")
-            yourid = yourid & "|" & Sector
-            excel.ActiveSheet.Range("G" & myrow).value = Sector
+            FieldValue = HTMLGetSection("<area>", CurrentData, "</area>", 0, "")
+            CRCText = CRCText & "|" & FieldValue
+            excel.ActiveSheet.Range("G" & myrow).value = FieldValue
 
             ' The stored checksum covers the downloaded values in the order they were read here,
             ' joined by "|" as UploadList joins them. Your data 7 and 8 get no separator, so while
             ' they are empty the checksum is the one UploadList takes.
-            excel.ActiveSheet.Range("C" & myrow).value = getCRC(yourid)
+            excel.ActiveSheet.Range("C" & myrow).value = getCRC(CRCText)
 
-            CurrentData = HTMLGetSection("<record>", GetAllListID, "</record>", -1, "")
+            CurrentData = HTMLGetSection("<record>", AllRecords, "</record>", -1, "")
             myrow = myrow + 1
 
         Loop
@@ -406,7 +403,7 @@ exitsub:
 
         Beep()
         MsgBox("Done!", MsgBoxStyle.SystemModal)
-        objectiveList = Nothing
+        NearestService = Nothing
         excel = Nothing
         Exit Sub
 
@@ -438,7 +435,7 @@ Failed:
         excel = GetObject(, "Excel.Application")
 
         LastErrorPosition = "ClearList : Initialisation of Web Service, firewall or internet problems."
-        Dim objectiveList As New zNearestWebService
+        Dim NearestService As New zNearestWebService
 
         LastErrorPosition = "ClearList : Reading Settings sheet.  Have you renamed it, moved the data or in edit mode?"
         Dim COID As Long = excel.sheets("Settings").Range("C4").value
@@ -448,14 +445,13 @@ Failed:
         Dim ListID As Long = excel.ActiveSheet.Range("D4").value
 
         Dim LastError As String = ""
-        Dim youridstatus As Long = 0
 
         LastErrorPosition = "ClearList : Calling web service"
         ' The sheet rows are cleared only after the server confirms the delete, so on failure the
         ' local list is kept.
-        If objectiveList.RemoveAllFromList(COID, ListID, YourPassword, LastError) = True Then
+        If NearestService.RemoveAllFromList(COID, ListID, YourPassword, LastError) = True Then
             MsgBox("List has been deleted on the server!", MsgBoxStyle.SystemModal)
-            UpdateTotals(objectiveList, COID, ListID, YourPassword)
+            UpdateTotals(NearestService, COID, ListID, YourPassword)
             excel.Rows("11:9999").Select()
             excel.Selection.ClearContents()
         Else
@@ -463,7 +459,7 @@ Failed:
         End If
 
 exitsub:
-        objectiveList = Nothing
+        NearestService = Nothing
         excel = Nothing
         Exit Sub
 
@@ -480,38 +476,38 @@ Failed:
         excel = GetObject(, "Excel.Application")
 
         LastErrorPosition = "TextMap : Initialisation of Web Service, firewall or internet problems."
-        Dim objectiveList As New zNearestWebService
+        Dim NearestService As New zNearestWebService
 
         LastErrorPosition = "TextMap : Reading Settings sheet.  Have you renamed it, moved the data or in edit mode?"
         Dim COID As Long = excel.sheets("Settings").Range("C4").value
         Dim YourPassword As String = excel.sheets("Settings").Range("C6").value
-        Dim WebSite As String = excel.sheets("Settings").Range("C8").value
+        Dim DataKey As String = excel.sheets("Settings").Range("C8").value
 
         LastErrorPosition = "TextMap : Reading List sheet.  Have you moved the data?"
-        Dim NumSites As Long = excel.ActiveSheet.Range("D3").value
-        Dim ListID As Long = excel.ActiveSheet.Range("D4").value
+        Dim ListID As Long = excel.ActiveSheet.Range("D3").value
+        Dim TemplateID As Long = excel.ActiveSheet.Range("D4").value
 
 
         Dim LastError As String = ""
-        Dim ReturnString As Object = System.Environment.MachineName
+        Dim MachineID As Object = System.Environment.MachineName
         Dim NearestResult As Long = 0
-        Dim MapCenter As String = ""
-        Dim MapZoomLevel As Long = 16
+        Dim YourGoogleMapKey As String = ""
+        Dim ZoomLevel As Long = 16
 
-        Dim MapTemplate As Boolean = False
-        Dim SiteMapTemplate As Boolean = False
-        Dim MapVisibleTemplate As Boolean = False
+        Dim ShowControls As Boolean = False
+        Dim ShowOverViewWindow As Boolean = False
+        Dim ShowTypeControls As Boolean = False
 
 
-        Dim AuthorisationKey As String = excel.ActiveSheet.Range("D5").value
-        Dim InputFormat As Long = excel.ActiveSheet.Range("D6").value
+        Dim TargetPostcode As String = excel.ActiveSheet.Range("D5").value
+        Dim PageNumber As Long = excel.ActiveSheet.Range("D6").value
 
-        Dim InputPostcode As Long = excel.ActiveSheet.Range("D7").value
+        Dim PageSize As Long = excel.ActiveSheet.Range("D7").value
 
-        Dim InputGridRef As Long = excel.ActiveSheet.Range("D8").value
-        Dim InputLon As String = excel.ActiveSheet.Range("D10").value
+        Dim WithinKM As Long = excel.ActiveSheet.Range("D8").value
+        Dim TypeFilter As String = excel.ActiveSheet.Range("D10").value
 
-        Dim IPAddress As String = excel.ActiveSheet.Range("D11").value
+        Dim ExtraFlags As String = excel.ActiveSheet.Range("D11").value
         Dim OutputFormat As String = excel.ActiveSheet.Range("D14").value
         Dim SaveTo As String = excel.ActiveSheet.Range("J3").value
 
@@ -524,19 +520,19 @@ Failed:
         ' leaves ReturnData empty, and the page is still written.
         Select Case OutputFormat
             Case "XML"
-                ReturnData = objectiveList.GetNearestToPostCodeXML(COID, NumSites, YourPassword, WebSite, LastError, ReturnString, AuthorisationKey, InputGridRef, InputPostcode, InputFormat, NearestResult, IPAddress, InputLon)
+                ReturnData = NearestService.GetNearestToPostCodeXML(COID, ListID, YourPassword, DataKey, LastError, MachineID, TargetPostcode, WithinKM, PageSize, PageNumber, NearestResult, ExtraFlags, TypeFilter)
             Case "HTML"
-                ReturnData = objectiveList.GetNearestToPostCodeTemplate(COID, ListID, NumSites, YourPassword, WebSite, LastError, ReturnString, AuthorisationKey, InputGridRef, InputPostcode, InputFormat, NearestResult, IPAddress, InputLon)
+                ReturnData = NearestService.GetNearestToPostCodeTemplate(COID, TemplateID, ListID, YourPassword, DataKey, LastError, MachineID, TargetPostcode, WithinKM, PageSize, PageNumber, NearestResult, ExtraFlags, TypeFilter)
             Case "MAP"
 
-                MapCenter = excel.ActiveSheet.Range("D19").value
-                MapZoomLevel = excel.ActiveSheet.Range("D20").value
-                MapTemplate = GetBoolean(excel.ActiveSheet.Range("D21").value)
-                SiteMapTemplate = GetBoolean(excel.ActiveSheet.Range("D22").value)
-                MapVisibleTemplate = GetBoolean(excel.ActiveSheet.Range("D23").value)
+                YourGoogleMapKey = excel.ActiveSheet.Range("D19").value
+                ZoomLevel = excel.ActiveSheet.Range("D20").value
+                ShowControls = GetBoolean(excel.ActiveSheet.Range("D21").value)
+                ShowOverViewWindow = GetBoolean(excel.ActiveSheet.Range("D22").value)
+                ShowTypeControls = GetBoolean(excel.ActiveSheet.Range("D23").value)
 
                 MapControlCode = excel.ActiveSheet.Range("D24").value
-                ReturnData = objectiveList.GetNearestToPostCodeTemplateAndMap(COID, ListID, NumSites, YourPassword, WebSite, LastError, ReturnString, AuthorisationKey, InputGridRef, InputPostcode, InputFormat, NearestResult, InputLon, MapCenter, MapZoomLevel, MapTemplate, SiteMapTemplate, MapVisibleTemplate, IPAddress, Map)
+                ReturnData = NearestService.GetNearestToPostCodeTemplateAndMap(COID, TemplateID, ListID, YourPassword, DataKey, LastError, MachineID, TargetPostcode, WithinKM, PageSize, PageNumber, NearestResult, TypeFilter, YourGoogleMapKey, ZoomLevel, ShowControls, ShowOverViewWindow, ShowTypeControls, ExtraFlags, Map)
         End Select
 
         'Write the HTML (testing only can comment out)
@@ -575,7 +571,7 @@ Failed:
 
 exitsub:
         Beep()
-        objectiveList = Nothing
+        NearestService = Nothing
         excel = Nothing
         Exit Sub
 
