@@ -5,7 +5,6 @@
 ''' </summary>
 Public Class zNearestWebService
 
-    Const CallWebService As Boolean = True
 #Region "WebService Calls"
 
 
@@ -20,7 +19,6 @@ Public Class zNearestWebService
     ''' </summary>
     Public Sub UpdateCustomerTotals(ByVal COID)
         Dim count As Long
-        Dim UpdateCount As Long
         Dim SQL As String
         ' This count must be taken after the entries are gone from NearestList, or the removed
         ' rows are counted again.
@@ -30,7 +28,7 @@ Public Class zNearestWebService
 
         'Only Update the count for the summary TABLE, Entrys have been &, removed from the DB already
         SQL = SQL & " WHERE ((COID)=" & CLng(COID) & ");"
-        UpdateCount = ExecuteSQL_MS(SQL, MS_DBConnectionString_POSTMANAGER, 0, 0, 0)
+        ExecuteSQL_MS(SQL, MS_DBConnectionString_POSTMANAGER, 0, 0, 0)
 
 
     End Sub
@@ -41,15 +39,14 @@ Public Class zNearestWebService
     End Function
 
     ''' <summary>
-    ''' The stored count is adjusted relative to its current value, so a negative Incree lowers it.
+    ''' The stored count is adjusted relative to its current value, so a negative Increase lowers it.
     ''' </summary>
-    Private Sub UpdateCustomerCount(ByVal COID As Long, ByVal Incree As Long)
+    Private Sub UpdateCustomerCount(ByVal COID As Long, ByVal Increase As Long)
         Dim SQL As String
-        Dim UpdateCount As Long
         SQL = "UPDATE [Company] SET "
-        SQL = SQL & " CO_NearestCount = CO_NearestCount + " & Incree & " "
+        SQL = SQL & " CO_NearestCount = CO_NearestCount + " & Increase & " "
         SQL = SQL & " WHERE ((COID)=" & COID & ");"
-        UpdateCount = ExecuteSQL_MS(SQL, MS_DBConnectionString_POSTMANAGER, 0, 0, 0)
+        ExecuteSQL_MS(SQL, MS_DBConnectionString_POSTMANAGER, 0, 0, 0)
     End Sub
     Public Function GetListCount(ByVal COID As Long, ByVal ListID As Long, ByVal Password As String, ByRef ErrorDesc As String, ByRef YourCurrentLimit As Long) As Long
         Dim WebAPI As New NearestWebService.WebServiceNearest
@@ -258,7 +255,6 @@ Public Class zNearestWebService
         WebAPI = Nothing
     End Function
     Public Function GetNearestToPostCodeTemplate(ByVal COID As Long, ByVal TemplateID As Integer, ByVal ListID As Integer, ByVal Password As String, ByVal DataKey As String, ByRef ErrorDesc As String, ByVal MachineID As String, ByVal TargetPostcode As String, ByVal WithinKM As Double, ByVal PageSize As Integer, ByVal PageNumber As Integer, ByRef ReturnedNumberOfRecords As Integer, ByVal ExtraFlags As String, ByVal TypeFilter As String) As String
-        Dim GoogleMapCode As String = ""
         Dim WebAPI As New NearestWebService.WebServiceNearest
         GetNearestToPostCodeTemplate = WebAPI.GetNearestToPostCodeTemplate(COID, TemplateID, ListID, Password, DataKey, ErrorDesc, MachineID, TargetPostcode, WithinKM, PageSize, PageNumber, ReturnedNumberOfRecords, ExtraFlags, TypeFilter)
         WebAPI = Nothing
@@ -321,8 +317,8 @@ Public Class zNearestWebService
                 ' longitude shrinks with the cosine of the latitude, so the longitude margin is
                 ' widened by it. Rows inside the box are then checked exactly at the distance test
                 ' below.
-                MilesWithin = WithinKM * 0.0091
-                Dim LongitudeWithin As Double = MilesWithin / Math.Cos(LatitudeX * Math.PI / 180)
+                Dim LatitudeWithin As Double = WithinKM * 0.0091
+                Dim LongitudeWithin As Double = LatitudeWithin / Math.Cos(LatitudeX * Math.PI / 180)
 
 
 
@@ -332,7 +328,7 @@ Public Class zNearestWebService
                 If AreaCode = "" Then
                     SQL = "SELECT NearestList.* FROM NearestList WHERE ("
                     SQL = SQL & "((NLLongitude)>" & (LongitudeX - LongitudeWithin).ToString(Globalization.CultureInfo.InvariantCulture) & ") and ((NLLongitude)<" & (LongitudeX + LongitudeWithin).ToString(Globalization.CultureInfo.InvariantCulture) & ") and "
-                    SQL = SQL & "((NLLatitude)>" & (LatitudeX - MilesWithin).ToString(Globalization.CultureInfo.InvariantCulture) & ") and ((NLLatitude)<" & (LatitudeX + MilesWithin).ToString(Globalization.CultureInfo.InvariantCulture) & ")"
+                    SQL = SQL & "((NLLatitude)>" & (LatitudeX - LatitudeWithin).ToString(Globalization.CultureInfo.InvariantCulture) & ") and ((NLLatitude)<" & (LatitudeX + LatitudeWithin).ToString(Globalization.CultureInfo.InvariantCulture) & ")"
                     SQL = SQL & " and NLCOID=" & COID & " and NLListID=" & ListID & ");"
                 Else
                     SQL = "SELECT NearestList.* FROM NearestList WHERE ("
@@ -354,10 +350,8 @@ Public Class zNearestWebService
                 End If
                 Results = Command.ExecuteReader
                 Dim KeyList As New System.Collections.SortedList
-                Dim recCount As Long
-                Dim rec2Count As Long
-                recCount = 0
-                rec2Count = 0
+                Dim MatchCount As Long
+                MatchCount = 0
                 ' KeyList sorts by its string key, and that sort order is the order in which
                 ' results are paged and ranked.
                 Do While Results.Read
@@ -372,14 +366,14 @@ Public Class zNearestWebService
                             ' in read order. For example, 3.4 km on the 7th match gives
                             ' "0000300006". Any change to the pipe-separated fields or their order
                             ' must be mirrored in the ExtractCode reads in the page loop.
-                            KeyList.Add(Format(Dist, "00000") & Format(rec2Count, "00000"), Results("NLYourID") & "|" & Results("NLYourData1") & "|" & Results("NLYourData2") & "|" & Results("NLYourData3") & "|" & Results("NLYourData4") & "|" & Results("NLYourData5") & "|" & Results("NLYourData6") & "|" & CDbl(Results("NLLatitude")).ToString(Globalization.CultureInfo.InvariantCulture) & "|" & CDbl(Results("NLLongitude")).ToString(Globalization.CultureInfo.InvariantCulture) & "|" & Results("NLPostCode") & "|" & Format(Results("NLDataAdded"), "yyyyMMdd") & "|" & Results("NLType") & "|" & Format(Dist, "###0.0"))
-                            rec2Count = rec2Count + 1
+                            KeyList.Add(Format(Dist, "00000") & Format(MatchCount, "00000"), Results("NLYourID") & "|" & Results("NLYourData1") & "|" & Results("NLYourData2") & "|" & Results("NLYourData3") & "|" & Results("NLYourData4") & "|" & Results("NLYourData5") & "|" & Results("NLYourData6") & "|" & CDbl(Results("NLLatitude")).ToString(Globalization.CultureInfo.InvariantCulture) & "|" & CDbl(Results("NLLongitude")).ToString(Globalization.CultureInfo.InvariantCulture) & "|" & Results("NLPostCode") & "|" & Format(Results("NLDataAdded"), "yyyyMMdd") & "|" & Results("NLType") & "|" & Format(Dist, "###0.0"))
+                            MatchCount = MatchCount + 1
                         End If
                     Else
                         ' In area mode the order is alphabetical by postcode. The match number
                         ' again keeps keys unique when postcodes repeat.
-                        KeyList.Add(Results("NLPostCode") & Format(rec2Count, "00000"), Results("NLYourID") & "|" & Results("NLYourData1") & "|" & Results("NLYourData2") & "|" & Results("NLYourData3") & "|" & Results("NLYourData4") & "|" & Results("NLYourData5") & "|" & Results("NLYourData6") & "|" & CDbl(Results("NLLatitude")).ToString(Globalization.CultureInfo.InvariantCulture) & "|" & CDbl(Results("NLLongitude")).ToString(Globalization.CultureInfo.InvariantCulture) & "|" & Results("NLPostCode") & "|" & Format(Results("NLDataAdded"), "yyyyMMdd") & "|" & Results("NLType") & "|0")
-                        rec2Count = rec2Count + 1
+                        KeyList.Add(Results("NLPostCode") & Format(MatchCount, "00000"), Results("NLYourID") & "|" & Results("NLYourData1") & "|" & Results("NLYourData2") & "|" & Results("NLYourData3") & "|" & Results("NLYourData4") & "|" & Results("NLYourData5") & "|" & Results("NLYourData6") & "|" & CDbl(Results("NLLatitude")).ToString(Globalization.CultureInfo.InvariantCulture) & "|" & CDbl(Results("NLLongitude")).ToString(Globalization.CultureInfo.InvariantCulture) & "|" & Results("NLPostCode") & "|" & Format(Results("NLDataAdded"), "yyyyMMdd") & "|" & Results("NLType") & "|0")
+                        MatchCount = MatchCount + 1
                     End If
 
 
@@ -392,50 +386,46 @@ Public Class zNearestWebService
                 Dim LoopCount As Long
                 Dim StartKey As Long
                 Dim counter As Long
-                Dim counter1 As Long
                 Dim counter2 As Long
                 Dim Charvalue As String
                 Dim TypeFilterDone As Boolean
-                Dim VYourID As String
+                Dim VYourID As Long
                 Dim VYourData1 As String
                 Dim VYourData2 As String
                 Dim VYourData3 As String
                 Dim VYourData4 As String
                 Dim VYourData5 As String
+                Dim VYourData6 As String
                 Dim VLatitude As String
                 Dim VLongitude As String
                 Dim vDataAdded As String
                 Dim VPostcode As String
                 Dim VType As String
-                Dim VDist As String
+                Dim VRecord As String
                 Dim GoogleMapClass As New zGoogleMap
-                Dim vRank As Long
 
                 ' A PageSize of 0 is raised to 1 so the page count below never divides by zero.
                 If PageSize = 0 Then
                     PageSize = 1
                 End If
                 ' A part page counts as a page, so 15 matches at 10 a page make 2 pages.
-                NumberOfPages = Math.Ceiling(rec2Count / PageSize)
+                NumberOfPages = Math.Ceiling(MatchCount / PageSize)
 
                 If TypeOfCall = "TMP" Or TypeOfCall = "MAP" Then
                     zTemplate.load(COID, TemplateID)
                     ReturnData = ReturnData & zTemplate.GetTemplateHeader(PageNumber, NumberOfPages, TargetPostcode) & vbCrLf
                     If TypeOfCall = "MAP" Then
-                        GoogleMapClass.SetHeader(zTemplate, rec2Count, TargetPostcode, LongitudeX, LatitudeX, YourGoogleMapKey, ZoomLevel, ShowControls, ShowOverViewWindow, ShowTypeControls, TypeFilterForTabs, TypeFilter)
+                        GoogleMapClass.SetHeader(zTemplate, MatchCount, TargetPostcode, LongitudeX, LatitudeX, YourGoogleMapKey, ZoomLevel, ShowControls, ShowOverViewWindow, ShowTypeControls, TypeFilterForTabs, TypeFilter)
                     End If
                 Else
-                    ReturnData = ReturnData & GetXMLHeader(rec2Count, "")
+                    ReturnData = ReturnData & GetXMLHeader(MatchCount, "")
                 End If
 
-                counter = 0
-                counter1 = 0
                 counter2 = 1
                 ' StartKey is a zero-based index into KeyList. With PageSize 10, page 1 starts at
                 ' index 0 and page 2 at index 10.
                 StartKey = (PageNumber - 1) * PageSize
                 LoopCount = KeyList.Count
-                counter = StartKey
 
                 LastRow = PageNumber * PageSize
                 If LastRow > LoopCount Then
@@ -444,27 +434,24 @@ Public Class zNearestWebService
 
                 For counter = StartKey To LastRow - 1
 
-                    counter1 = counter1 + 1
-
                     ' The appended "|" gives the last field a trailing separator like every other
                     ' field.
-                    VDist = KeyList.GetByIndex(counter) & "|"
-                    vRank = ExtractCode(VDist, -1, "|")
-                    VYourID = ExtractCode(VDist, -1, "|")
-                    VYourData1 = ExtractCode(VDist, -1, "|")
-                    VYourData2 = ExtractCode(VDist, -1, "|")
-                    VYourData3 = ExtractCode(VDist, -1, "|")
-                    VYourData4 = ExtractCode(VDist, -1, "|")
-                    VYourData5 = ExtractCode(VDist, -1, "|")
-                    VLatitude = ExtractCode(VDist, -1, "|")
-                    VLongitude = ExtractCode(VDist, -1, "|")
-                    VPostcode = ExtractCode(VDist, -1, "|")
-                    vDataAdded = ExtractCode(VDist, -1, "|")
-                    VType = ExtractCode(VDist, -1, "|")
-                    ' MilesWithin is reused here to hold this row's distance text. That text is
-                    ' Dist formatted as ###0.0, or "0" in area mode.
-                    MilesWithin = CDbl(ExtractCode(VDist, -1, "|"))
-                    KmWithin = MilesWithin * 0.621371192
+                    VRecord = KeyList.GetByIndex(counter) & "|"
+                    VYourID = ExtractCode(VRecord, -1, "|")
+                    VYourData1 = ExtractCode(VRecord, -1, "|")
+                    VYourData2 = ExtractCode(VRecord, -1, "|")
+                    VYourData3 = ExtractCode(VRecord, -1, "|")
+                    VYourData4 = ExtractCode(VRecord, -1, "|")
+                    VYourData5 = ExtractCode(VRecord, -1, "|")
+                    VYourData6 = ExtractCode(VRecord, -1, "|")
+                    VLatitude = ExtractCode(VRecord, -1, "|")
+                    VLongitude = ExtractCode(VRecord, -1, "|")
+                    VPostcode = ExtractCode(VRecord, -1, "|")
+                    vDataAdded = ExtractCode(VRecord, -1, "|")
+                    VType = ExtractCode(VRecord, -1, "|")
+                    ' The last field is Dist in km formatted as ###0.0, or "0" in area mode.
+                    KmWithin = CDbl(ExtractCode(VRecord, -1, "|"))
+                    MilesWithin = KmWithin * 0.621371192
                     Charvalue = ""
                     ' Only the first 26 shown rows get a letter, A to Z (Chr(65) is "A"). Later
                     ' rows get an empty string. counter2 advances only on rows that pass the type
@@ -489,16 +476,16 @@ Public Class zNearestWebService
                     Select Case TypeOfCall
                         Case "XML"
                             If TypeFilterDone Then
-                                ReturnData = ReturnData & GetXMLDetails(vRank, VYourID, VYourData1, VYourData2, VYourData3, VYourData4, VYourData5, VLatitude, VLongitude, VPostcode, vDataAdded, VType, StartKey + counter2, Charvalue, MilesWithin, KmWithin)
+                                ReturnData = ReturnData & GetXMLDetails(VYourID, VYourData1, VYourData2, VYourData3, VYourData4, VYourData5, VYourData6, VLatitude, VLongitude, VPostcode, vDataAdded, VType, StartKey + counter2, Charvalue, KmWithin, MilesWithin)
                             End If
                         Case "TMP", "MAP"
                             If TypeFilterDone Then
-                                ReturnData = ReturnData & zTemplate.GetTemplateDetails(vRank, VYourID, VYourData1, VYourData2, VYourData3, VYourData4, VYourData5, VLatitude, VLongitude, VPostcode, vDataAdded, VType, StartKey + counter2, Charvalue, MilesWithin, KmWithin) & vbCrLf
+                                ReturnData = ReturnData & zTemplate.GetTemplateDetails(VYourID, VYourData1, VYourData2, VYourData3, VYourData4, VYourData5, VYourData6, VLatitude, VLongitude, VPostcode, vDataAdded, VType, StartKey + counter2, Charvalue, KmWithin, MilesWithin) & vbCrLf
                             End If
                             ' Map details are added for every row on the page, whether or not it
                             ' passed the type filter. The filter is passed to SetDetails instead.
                             If TypeOfCall = "MAP" Then
-                                GoogleMapClass.SetDetails(zTemplate, TypeFilter, vRank, VYourID, VYourData1, VYourData2, VYourData3, VYourData4, VYourData5, VLatitude, VLongitude, VPostcode, vDataAdded, VType, StartKey + counter2, Charvalue, MilesWithin, KmWithin)
+                                GoogleMapClass.SetDetails(zTemplate, TypeFilter, VYourID, VYourData1, VYourData2, VYourData3, VYourData4, VYourData5, VYourData6, VLatitude, VLongitude, VPostcode, vDataAdded, VType, StartKey + counter2, Charvalue, KmWithin, MilesWithin)
                             End If
                         Case ""
 
@@ -522,15 +509,15 @@ Public Class zNearestWebService
 
 
                 ' With a type filter, the reported count is counter2 - 1, which is the number of
-                ' rows shown on this page only. Without a filter, it is rec2Count, the number of
+                ' rows shown on this page only. Without a filter, it is MatchCount, the number of
                 ' matches.
                 If TypeFilter <> "" Then
-                    rec2Count = counter2 - 1
+                    MatchCount = counter2 - 1
                 End If
                 ' The "_recordcount_" placeholder is replaced only after the body is built,
                 ' because the filtered count is known only once the loop has finished.
-                ReturnData = ReturnData.Replace("_recordcount_", rec2Count)
-                ReturnedNumberOfRecords = rec2Count
+                ReturnData = ReturnData.Replace("_recordcount_", MatchCount)
+                ReturnedNumberOfRecords = MatchCount
                 zTemplate = Nothing
                 GoogleMapClass = Nothing
             Else
