@@ -38,14 +38,10 @@ Public Class zDistance
 	End Function
 
 	Public Function deg2rad(ByRef Deg)
-		Dim returnVar As Double = (Deg * pi) / 180
-
-		Return returnVar
+		Return (Deg * pi) / 180
 	End Function
 	Public Function rad2deg(ByRef Rad)
-		Dim returnVar As Double = (Rad * 180) / pi
-
-		Return returnVar
+		Return (Rad * 180) / pi
 	End Function
 
 End Class
