@@ -66,16 +66,13 @@ Module Globals
     End Function
 
     Public Function QueryDate(ByVal DateControl As Object, Optional ByVal IncludeTime As Integer = 0) As String
-        Dim desc As String
-
         If IncludeTime Then
             ' The literal is "('dd MMM yyyy hh:mm:ss')" with a 24-hour hour. The month name
             ' follows the current culture.
-            desc = "('" & Format(Day(CDate(DateControl)), "00") & " " & Format(DateControl, "MMM") & " " & Year(CDate(DateControl)) & " " & Format(Hour(CDate(DateControl)), "00") & ":" & Format(Minute(CDate(DateControl)), "00") & ":" & Format(Second(CDate(DateControl)), "00") & "')"
+            QueryDate = "('" & Format(Day(CDate(DateControl)), "00") & " " & Format(DateControl, "MMM") & " " & Year(CDate(DateControl)) & " " & Format(Hour(CDate(DateControl)), "00") & ":" & Format(Minute(CDate(DateControl)), "00") & ":" & Format(Second(CDate(DateControl)), "00") & "')"
         Else
-            desc = "('" & Format(Day(CDate(DateControl)), "00") & " " & Format(DateControl, "MMM") & " " & Year(CDate(DateControl)) & "')"
+            QueryDate = "('" & Format(Day(CDate(DateControl)), "00") & " " & Format(DateControl, "MMM") & " " & Year(CDate(DateControl)) & "')"
         End If
-        QueryDate = desc
 
     End Function
 
@@ -83,7 +80,6 @@ Module Globals
         Dim Connection As New System.Data.SqlClient.SqlConnection
         Dim Command As System.Data.SqlClient.SqlCommand
         Dim ErrorString As String
-        Dim St As String
         Dim Trans As System.Data.SqlClient.SqlTransaction
         Dim MSSQLError As System.Data.SqlClient.SqlError
 
@@ -112,8 +108,7 @@ Module Globals
                     ErrorString = ErrorString & "Message = " & MSSQLError.Message & vbNewLine
                     ErrorString = ErrorString & "Source = " & MSSQLError.Source & vbNewLine
                 Next
-                St = "Error SQL " & ErrorString & vbNewLine & SQL
-                MsgBox(St)
+                MsgBox("Error SQL " & ErrorString & vbNewLine & SQL)
             End If
             Trans.Rollback()
         Catch ex As Exception
